@@ -61,6 +61,7 @@ namespace AdHocSharp
 			this.cmdOut9.Click += new System.EventHandler(this.cmdOut9_Click);
 			this.cmdHide.Click += new System.EventHandler(this.cmdHide_Click);
 			this.ahMain.Finish += new Aspose.AdHoc.AdHoc.FinishEventHandler(this.ahMain_Finish);
+			this.ahMain.PageChanged += new Aspose.AdHoc.AdHoc.PageChangedEventHandler(this.ahMain_PageChanged);
 			this.Load += new System.EventHandler(this.Page_Load);
 		}
 

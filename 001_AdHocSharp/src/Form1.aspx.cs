@@ -36,6 +36,7 @@ namespace AdHocSharp
 		{    
 			this.ID = "Form1";
 			this.Load += new System.EventHandler(this.Page_Load);
+			this.Disposed += new System.EventHandler(this.Page_Disposed);
 		}
 
 		private void Page_Load(object sender, System.EventArgs e)

@@ -9,7 +9,7 @@ Imports System.Web.UI.WebControls
 Public Class _Default
     Inherits System.Web.UI.Page
 
-    Const ConnectString As String = "server=dbserver.example\SQLINSTANCE;database=Northwind;Persist Security Info = true;Trusted_Connection=no;UID=dbuser; PWD=YOUR_PASSWORD"
+    Shared ReadOnly ConnectString As String = System.Web.Configuration.WebConfigurationManager.AppSettings("ConnectString")
 
 #Region " Web Form Designer Generated Code "
 

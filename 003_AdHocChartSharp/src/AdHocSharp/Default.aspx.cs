@@ -63,6 +63,7 @@ namespace AdHocSharp
             cmdOut9.Click += new EventHandler(cmdOut9_Click);
             cmdHide.Click += new EventHandler(cmdHide_Click);
             ahMain.Finish += new AdHoc.FinishEventHandler(ahMain_Finish);
+            ahMain.PageChanged += new AdHoc.PageChangedEventHandler(ahMain_PageChanged);
             this.Load += new EventHandler(Page_Load);
 		}
 		#endregion
@@ -78,11 +79,12 @@ namespace AdHocSharp
             if (!(IsPostBack))
 			{
                 // Server.MapPath(".") resolves to this page's folder, so NorthWind.MDB must sit
-                // beside Default.aspx. The Jet 4.0 provider needs a 32-bit process.
-                string sConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0; Data Source=" + Server.MapPath(".") + "\\NorthWind.MDB";
-                System.Data.OleDb.OleDbConnection oConnection = new System.Data.OleDb.OleDbConnection(sConnectionString);
+                // beside Default.aspx. It is a SQLite file, read through the SQLite ODBC driver,
+                // which is native code, so the path is joined with "/".
+                string sConnectionString = "Driver=SQLite3;Database=" + Server.MapPath(".") + "/NorthWind.MDB";
+                System.Data.Odbc.OdbcConnection oConnection = new System.Data.Odbc.OdbcConnection(sConnectionString);
                 oConnection.Open();
-                System.Data.OleDb.OleDbDataAdapter oAdapter = new System.Data.OleDb.OleDbDataAdapter("SELECT * From Invoices", oConnection);
+                System.Data.Odbc.OdbcDataAdapter oAdapter = new System.Data.Odbc.OdbcDataAdapter("SELECT * From Invoices", oConnection);
                 System.Data.DataSet oDataSet = new System.Data.DataSet();
                 oAdapter.Fill(oDataSet);
                 // The DataSet is disconnected, so the connection can close once Fill has copied

@@ -240,7 +240,7 @@ namespace Aspose.Chart.Demos
 		}
 
 		/// <summary>
-		/// Lists only Decimal, Int32 and Int16 columns, so the value loop in BindData can parse the
+		/// Lists only Decimal, Double, Int32 and Int16 columns, so the value loop in BindData can parse the
 		/// chosen column as a number. rowNU counts columns and is not read.
 		/// </summary>
 		private void LoadDDList()
@@ -248,7 +248,7 @@ namespace Aspose.Chart.Demos
 			int rowNU = 1;
 			foreach(DataColumn dc in dv.Table.Columns)
 			{
-				if(dc.DataType == System.Type.GetType("System.Decimal") || dc.DataType == System.Type.GetType("System.Int32") || dc.DataType == System.Type.GetType("System.Int16"))
+				if(dc.DataType == System.Type.GetType("System.Decimal") || dc.DataType == System.Type.GetType("System.Double") || dc.DataType == System.Type.GetType("System.Int32") || dc.DataType == System.Type.GetType("System.Int16"))
 					ddl1Feild.Items.Add(dc.ToString());
 				rowNU ++;
 			}
