@@ -412,7 +412,18 @@ namespace Aspose.AdHoc
 			if (Table == null)
 				return;
 			if (CurrentPage == 1)
-				ViewState["Chosen"] = new ArrayList(posted.GetValues(UniqueID + "$fields") ?? new string[0]);
+			{
+				// The fields still checked keep their order; those newly checked follow.
+				ArrayList checkedFields = new ArrayList(posted.GetValues(UniqueID + "$fields") ?? new string[0]);
+				ArrayList chosen = new ArrayList();
+				foreach (string field in Chosen)
+					if (checkedFields.Contains(field))
+						chosen.Add(field);
+				foreach (string field in checkedFields)
+					if (!chosen.Contains(field))
+						chosen.Add(field);
+				ViewState["Chosen"] = chosen;
+			}
 			string conditionField = posted[UniqueID + "$field"];
 			if (CurrentPage == 2 && conditionField != null && Fields.Contains(conditionField))
 			{

@@ -24,6 +24,11 @@ namespace Aspose.Word
 		internal string Rtf;
 		public readonly MailMerge MailMerge;
 
+		/// <summary>An empty document.</summary>
+		public Document() : this("{\\rtf1\\ansi\\deff0{\\fonttbl{\\f0 Arial;}}\r\n\\pard\\f0\\fs22\\par\r\n}\r\n")
+		{
+		}
+
 		internal Document(string rtf)
 		{
 			Rtf = rtf;
@@ -34,6 +39,19 @@ namespace Aspose.Word
 		{
 			byte[] bytes = Encoding.ASCII.GetBytes(Rtf);
 			stream.Write(bytes, 0, bytes.Length);
+		}
+
+		/// <summary>Places the PNG picture in fileName at the end of the document, at its size in pixels.</summary>
+		public void InsertImage(string fileName)
+		{
+			byte[] png = File.ReadAllBytes(fileName);
+			int width = (png[16] << 24) | (png[17] << 16) | (png[18] << 8) | png[19];
+			int height = (png[20] << 24) | (png[21] << 16) | (png[22] << 8) | png[23];
+			StringBuilder pict = new StringBuilder("\\pard{\\pict\\pngblip\\picw" + width + "\\pich" + height
+				+ "\\picwgoal" + width * 15 + "\\pichgoal" + height * 15 + "\r\n");
+			foreach (byte b in png)
+				pict.Append(b.ToString("x2"));
+			Rtf = Rtf.Insert(BodyEnd(), pict.Append("}\\par\r\n").ToString());
 		}
 
 		/// <summary>Index of the first character of the body, after the header groups (fonts, colours, styles, info).</summary>
