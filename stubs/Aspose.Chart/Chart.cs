@@ -7,6 +7,7 @@ using System.Drawing;
 using System.Drawing.Drawing2D;
 using System.Drawing.Imaging;
 using System.Globalization;
+using System.IO;
 using System.Linq;
 
 namespace Aspose.Chart
@@ -160,7 +161,9 @@ namespace Aspose.Chart
 							g.FillRectangle(swatch, plot.Right + 10, plot.Top + 16 * s, 10, 10);
 						g.DrawString(NSeries[s].Name, font, Brushes.Black, plot.Right + 24, plot.Top + 16 * s - 2);
 					}
-				bitmap.Save(fileName, format);
+				// A managed stream, so that the runtime maps the path (GDI+ would take it as it is).
+				using (FileStream file = File.Create(fileName))
+					bitmap.Save(file, format);
 			}
 		}
 

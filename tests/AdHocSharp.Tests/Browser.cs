@@ -105,6 +105,12 @@ namespace AdHocSharp.Tests
 			return this;
 		}
 
+		/// <summary>The value of the input named name.</summary>
+		public string Field(string name)
+		{
+			return Attribute(Regex.Match(Html, "<input[^>]*\\sname=\"" + name + "\"[^>]*>").Value, "value");
+		}
+
 		/// <summary>The text inside the element with this id.</summary>
 		public string Text(string id)
 		{
