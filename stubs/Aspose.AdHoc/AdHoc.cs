@@ -262,8 +262,7 @@ namespace Aspose.AdHoc
 
 		private bool IsText(string field)
 		{
-			Type t = FieldType(field);
-			return t == typeof(string) || t == typeof(char) || t == typeof(Guid);
+			return FieldType(field) == typeof(string);
 		}
 
 		private bool IsDate(string field)
@@ -282,14 +281,6 @@ namespace Aspose.AdHoc
 				if (!DateTime.TryParse(value, CultureInfo.InvariantCulture, DateTimeStyles.None, out date))
 					return false;
 				value = Text(date);
-				return true;
-			}
-			if (FieldType(field) == typeof(bool))
-			{
-				bool flag;
-				if (!bool.TryParse(value, out flag))
-					return false;
-				value = flag.ToString();
 				return true;
 			}
 			decimal number;
