@@ -151,7 +151,7 @@ namespace Aspose.Chart
 				int legendWidth = ChartArea.LegendBox.IsVisible ? 90 : 0;
 				Rectangle plot = new Rectangle(50, 32, Math.Max(10, bitmap.Width - 70 - legendWidth), Math.Max(10, bitmap.Height - 60));
 				if (NSeries.Count > 0 && IsRound(NSeries[0].ChartType))
-					DrawSlices(g, font, plot, NSeries[0]);
+					DrawSlices(g, plot, NSeries[0]);
 				else
 					DrawPlot(g, font, plot);
 				if (legendWidth > 0)
@@ -190,7 +190,7 @@ namespace Aspose.Chart
 		}
 
 		/// <summary>Pie-like types: one slice per point of the first series, sized by its value.</summary>
-		private void DrawSlices(Graphics g, Font font, Rectangle plot, ASeries series)
+		private void DrawSlices(Graphics g, Rectangle plot, ASeries series)
 		{
 			double total = series.DataPoints.Sum(p => Math.Abs(p.YValues[0]));
 			int size = Math.Min(plot.Width, plot.Height);
