@@ -73,6 +73,11 @@ namespace AdHocSharp.Tests
 			Assert.Equal(new Size(500, 300), unitPrice.Size);
 			Bitmap extendedPrice = Picture(chart.Post("ddl1Feild", "ExtendedPrice"));
 			Assert.NotEqual(Bars(unitPrice), Bars(extendedPrice));
+			// Another user's chart leaves this one's picture in place.
+			Chart();
+			Assert.Equal(new Size(500, 300), Picture(chart).Size);
+			// The order whose Freight is not known yet is left out of the chart.
+			Assert.Equal(new Size(500, 300), Picture(Open().Post("ahMain$fields", "Freight", "ahMain", "Finish")).Size);
 		}
 
 		/// <summary>How many rows of pixels of each column are in the palette's first colour.</summary>

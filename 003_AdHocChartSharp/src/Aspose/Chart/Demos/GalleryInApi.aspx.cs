@@ -217,7 +217,8 @@ namespace Aspose.Chart.Demos
 			{
 				try
 				{
-					File.Delete(tempAsposeImages[i]);
+					if(File.GetLastWriteTime(tempAsposeImages[i]) < DateTime.Now.AddMinutes(-Session.Timeout))
+						File.Delete(tempAsposeImages[i]);
 				}
 				catch(Exception ex)
 				{
@@ -435,9 +436,10 @@ namespace Aspose.Chart.Demos
 
 				for(int i =0 ; i<dv.Table.Rows.Count ; i++)
 				{
-					// Each cell goes through ToString and double.Parse. A DBNull cell becomes an
-					// empty string, which double.Parse rejects, and parsing follows the server
-					// culture.
+					// A row without a value in the chosen column is left out. Each other cell goes
+					// through ToString and double.Parse, which follows the server culture.
+					if(dv.Table.Rows[i].IsNull(ddl1Feild.SelectedItem.Text))
+						continue;
 					double number = double.Parse(dv.Table.Rows[i].ItemArray.GetValue (dv.Table.Columns.IndexOf (ddl1Feild.SelectedItem.Text)).ToString());
 					chart.ChartArea.AxisX.IntervalType = IntervalType.Numeric;
 					ser.DataPoints.Add(number);
