@@ -86,10 +86,16 @@ namespace AdHocSharp
                 oConnection.Open();
                 System.Data.Odbc.OdbcDataAdapter oAdapter = new System.Data.Odbc.OdbcDataAdapter("SELECT * From Invoices", oConnection);
                 System.Data.DataSet oDataSet = new System.Data.DataSet();
-                oAdapter.Fill(oDataSet);
                 // The DataSet is disconnected, so the connection can close once Fill has copied
-                // the rows.
-                oConnection.Close();
+                // the rows, or has failed.
+                try
+                {
+                    oAdapter.Fill(oDataSet);
+                }
+                finally
+                {
+                    oConnection.Close();
+                }
 
                 // Only one SELECT was run, so Tables[0] holds the Invoices rows.
                 ahMain.DataSource = oDataSet.Tables[0];

@@ -210,9 +210,10 @@ namespace Aspose.Chart.Demos
 			// Delete former Aspose temp files.
 			string[] tempAsposeImages = Directory.GetFiles(subPath,@"*AsposeChartTemp.png");
       
-			// Every file in Temp that matches the pattern is removed, whichever request made it. A
-			// file that cannot be deleted (locked, say) is skipped by the catch, and the loop goes
-			// on.
+			// A file in Temp that matches the pattern is removed, whichever request made it, once it
+			// is older than the session timeout: a newer one may still be awaited by another user's
+			// browser or Word page. A file that cannot be deleted (locked, say) is skipped by the
+			// catch, and the loop goes on.
 			for (int i=0; i<tempAsposeImages.Length; i++)
 			{
 				try
@@ -323,9 +324,9 @@ namespace Aspose.Chart.Demos
 			if(threeDChart)
 				chart.ChartArea.Transparence = 200;
 
-			// This reads the Visible state left from the previous request, since
-			// ConfigCustomAttributes runs after it and resets visibility.
-			if(CheckBox3.Visible || CheckBox4.Visible)
+			// The grid boxes are shown for Bar charts only (by ConfigCustomAttributes, which runs
+			// later), so a box left checked counts only while the chart is a Bar.
+			if(chartType.ToLower() == "bar" && (CheckBox3.Checked || CheckBox4.Checked))
 			{
 				chart.ChartArea.AxisX.IsMajorGridVisible = false;
 				chart.ChartArea.AxisY.IsMajorGridVisible = false;
@@ -892,14 +893,14 @@ namespace Aspose.Chart.Demos
 				Label53.Visible = ! pieVisible;
 				TextBox17.Visible = !pieVisible;
 			}
-			// These lines run after the block above, so CheckBox20 alone decides whether the
-			// manual axis range boxes show, even for types whose axis controls were just hidden.
-			Label49.Visible = !CheckBox20.Checked;
-			Label50.Visible = !CheckBox20.Checked;
-			TextBox13.Visible = !CheckBox20.Checked;
-			TextBox14.Visible = !CheckBox20.Checked;
-			Label42.Visible = !CheckBox20.Checked;
-			TextBox12.Visible = !CheckBox20.Checked;
+			// The manual axis range boxes show while CheckBox20 is unchecked, and only for the
+			// types whose axis controls the block above left visible.
+			Label49.Visible = !pieVisible && !CheckBox20.Checked;
+			Label50.Visible = !pieVisible && !CheckBox20.Checked;
+			TextBox13.Visible = !pieVisible && !CheckBox20.Checked;
+			TextBox14.Visible = !pieVisible && !CheckBox20.Checked;
+			Label42.Visible = !pieVisible && !CheckBox20.Checked;
+			TextBox12.Visible = !pieVisible && !CheckBox20.Checked;
 		}
 
 		/// <summary>
