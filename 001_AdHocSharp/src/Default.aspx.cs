@@ -77,8 +77,7 @@ namespace AdHocSharp
 			if (this.IsPostBack == false)
 			{
 				Aspose.DemoData.DD dd = new Aspose.DemoData.DD();
-				DataTable dt = new DataTable();
-				dt = dd.LoadDataTable();
+				DataTable dt = dd.LoadDataTable();
 				ahMain.DataSource = dt;
 				ahMain.DataBind();
 				ahMain.SetFieldDisplayName("FName","First Name");
@@ -208,7 +207,6 @@ namespace AdHocSharp
 			System.Web.UI.Page pgMe;
 			DataTable dt;
 			pgMe = this.Page;
-			dt = new System.Data.DataTable();
 			dt = ahMain.FilteredDataTable;
 			// When FilteredDataTable is null, no table is stored and no popup opens.
 			if (dt != null)
@@ -228,7 +226,6 @@ namespace AdHocSharp
 			System.Web.UI.Page pgMe;
 			DataTable dt;
 			pgMe = this.Page;
-			dt = new System.Data.DataTable();
 			dt = ahMain.FilteredDataTable;
 			if (dt != null)
 			{

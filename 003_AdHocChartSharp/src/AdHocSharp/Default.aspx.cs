@@ -72,11 +72,11 @@ namespace AdHocSharp
 		private void Page_Load(object sender, System.EventArgs e)
 		{
             // A property cannot be passed by ref, so Page is first copied into a local variable.
-            System.Web.UI.Page tmpLoopVar0 = Page;
-            XLib.NoRightClickSilent(ref tmpLoopVar0);
+            System.Web.UI.Page pgMe = Page;
+            XLib.NoRightClickSilent(ref pgMe);
 
             // Put user code to initialize the page here
-            if (!(IsPostBack))
+            if (!IsPostBack)
 			{
                 // Server.MapPath(".") resolves to this page's folder, so NorthWind.MDB must sit
                 // beside Default.aspx. It is a SQLite file, read through the SQLite ODBC driver,
@@ -124,7 +124,7 @@ namespace AdHocSharp
         private void ahMain_PageChanged()
         {
             // The output buttons and label appear only when the builder is on page 3.
-            bool bVisible = ahMain.CurrentPage == 3 ? true : false;
+            bool bVisible = ahMain.CurrentPage == 3;
             cmdOut1.Visible = bVisible;
             cmdOut2.Visible = bVisible;
             cmdOut3.Visible = bVisible;
@@ -151,54 +151,54 @@ namespace AdHocSharp
             // Every output button follows the same order: write MsgDesc and MsgBox first, then
             // open MsgBox.aspx. Session.Add overwrites an existing key, so repeated clicks replace
             // the old text.
-            System.Web.UI.Page tmpLoopVar0 = Page;
+            System.Web.UI.Page pgMe = Page;
 
             Session.Add("MsgDesc", "Select Statement:");
 			Session.Add("MsgBox", ahMain.FilteredSelectStatement);
-			XLib.OpenWindowAdv(ref tmpLoopVar0, "MsgBox.aspx", 420, 200, false, XLib.WINDOW_TARGET.New, "oMsgBox", false, false, false, false, false, false, false, false, false);
+			XLib.OpenWindowAdv(ref pgMe, "MsgBox.aspx", 420, 200, false, XLib.WINDOW_TARGET.New, "oMsgBox", false, false, false, false, false, false, false, false, false);
 		}
 
 		private void cmdOut2_Click(object sender, System.EventArgs e)
 		{
-            System.Web.UI.Page tmpLoopVar0 = Page;
+            System.Web.UI.Page pgMe = Page;
             Session.Add("MsgDesc", "Where Statement:");
 			Session.Add("MsgBox", ahMain.FilteredWhereStatement);
-            XLib.OpenWindowAdv(ref tmpLoopVar0, "MsgBox.aspx", 420, 200, false, XLib.WINDOW_TARGET.New, "oMsgBox", false, false, false, false, false, false, false, false, false);
+            XLib.OpenWindowAdv(ref pgMe, "MsgBox.aspx", 420, 200, false, XLib.WINDOW_TARGET.New, "oMsgBox", false, false, false, false, false, false, false, false, false);
 		}
 
 
 		private void cmdOut3_Click(object sender, System.EventArgs e)
 		{
-            System.Web.UI.Page tmpLoopVar0 = Page;
+            System.Web.UI.Page pgMe = Page;
             Session.Add("MsgDesc", "Order By Statement:");
 			Session.Add("MsgBox", ahMain.FilteredOrderStatement);
-            XLib.OpenWindowAdv(ref tmpLoopVar0, "MsgBox.aspx", 420, 200, false, XLib.WINDOW_TARGET.New, "oMsgBox", false, false, false, false, false, false, false, false, false);
+            XLib.OpenWindowAdv(ref pgMe, "MsgBox.aspx", 420, 200, false, XLib.WINDOW_TARGET.New, "oMsgBox", false, false, false, false, false, false, false, false, false);
 		}
 
 		private void cmdOut4_Click(object sender, System.EventArgs e)
 		{
-            System.Web.UI.Page tmpLoopVar0 = Page;
+            System.Web.UI.Page pgMe = Page;
             Session.Add("MsgDesc", "Row Filter Statement:");
 			Session.Add("MsgBox", ahMain.FilteredDataViewRowFilterStatement);
-            XLib.OpenWindowAdv(ref tmpLoopVar0, "MsgBox.aspx", 420, 200, false, XLib.WINDOW_TARGET.New, "oMsgBox", false, false, false, false, false, false, false, false, false);
+            XLib.OpenWindowAdv(ref pgMe, "MsgBox.aspx", 420, 200, false, XLib.WINDOW_TARGET.New, "oMsgBox", false, false, false, false, false, false, false, false, false);
 		}
 
 		private void cmdOut5_Click(object sender, System.EventArgs e)
 		{
-            System.Web.UI.Page tmpLoopVar0 = Page;
+            System.Web.UI.Page pgMe = Page;
             Session.Add("MsgDesc", "Full SQL Statement:");
 			Session.Add("MsgBox", ahMain.FilteredSQL);
-            XLib.OpenWindowAdv(ref tmpLoopVar0, "MsgBox.aspx", 420, 200, false, XLib.WINDOW_TARGET.New, "oMsgBox", false, false, false, false, false, false, false, false, false);
+            XLib.OpenWindowAdv(ref pgMe, "MsgBox.aspx", 420, 200, false, XLib.WINDOW_TARGET.New, "oMsgBox", false, false, false, false, false, false, false, false, false);
 
 
 		}
 
 		private void cmdOut6_Click(object sender, System.EventArgs e)
 		{
-            System.Web.UI.Page tmpLoopVar0 = Page;
+            System.Web.UI.Page pgMe = Page;
             Session.Add("MsgDesc", "Human-Readable Where Statement:");
 			Session.Add("MsgBox", ahMain.FilteredHumanReadableWhereStatement);
-            XLib.OpenWindowAdv(ref tmpLoopVar0, "MsgBox.aspx", 420, 200, false, XLib.WINDOW_TARGET.New, "oMsgBox", false, false, false, false, false, false, false, false, false);
+            XLib.OpenWindowAdv(ref pgMe, "MsgBox.aspx", 420, 200, false, XLib.WINDOW_TARGET.New, "oMsgBox", false, false, false, false, false, false, false, false, false);
 		}
 
         private void cmdOut7_Click(object sender, System.EventArgs e)
@@ -220,21 +220,18 @@ namespace AdHocSharp
             // Aspose.Word to view the output file.
 
 
-            System.Web.UI.Page tmpLoopVar0 = Page;
-            System.Data.DataTable oDT = new System.Data.DataTable();
-            // The new DataTable is replaced at once. What matters is whether FilteredDataTable
-            // returned null.
-            oDT = ahMain.FilteredDataTable;
+            System.Web.UI.Page pgMe = Page;
+            System.Data.DataTable oDT = ahMain.FilteredDataTable;
 
             // When there is no filtered table, nothing is stored in session and no window opens.
-            if (!(oDT == null))
+            if (oDT != null)
             {
                 // The table is stored under OutputDataTable before the notice window opens.
                 Session.Add("OutputDataTable", oDT);
                 Session.Add("MsgDesc", "Very Important:");
                 // The \n pairs put blank lines between the sentences of the notice.
                 Session.Add("MsgBox", "Aspose.Excel (which is used to create this file) is a seperate product and is not included with Aspose.AdHoc.\n\nAspose.Excel must be purchased seperately!\n\nYour download will begin in 5 seconds...");
-                XLib.OpenWindowAdv(ref tmpLoopVar0, "MsgBox.aspx", 420, 200, false, XLib.WINDOW_TARGET.New, "oMsgBox", false, false, false, false, false, false, false, false, false);
+                XLib.OpenWindowAdv(ref pgMe, "MsgBox.aspx", 420, 200, false, XLib.WINDOW_TARGET.New, "oMsgBox", false, false, false, false, false, false, false, false, false);
             }
         }
 
@@ -247,16 +244,15 @@ namespace AdHocSharp
             // the XLib.OpenWindowAdv() function.
             // All of the above is also true for Aspose.Excel.
 
-            System.Web.UI.Page tmpLoopVar0 = Page;
-            System.Data.DataTable oDT = new System.Data.DataTable();
-            oDT = ahMain.FilteredDataTable;
+            System.Web.UI.Page pgMe = Page;
+            System.Data.DataTable oDT = ahMain.FilteredDataTable;
 
-            if (!(oDT == null))
+            if (oDT != null)
             {
                 Session.Add("OutputDataTable", oDT);
                 Session.Add("MsgDesc", "Very Important:");
                 Session.Add("MsgBox", "Aspose.Word (which is used to create this file) is a seperate product and is not included with Aspose.AdHoc.\n\nAspose.Word must be purchased seperately!\n\nYour download will begin in 5 seconds...");
-                XLib.OpenWindowAdv(ref tmpLoopVar0, "MsgBox.aspx", 420, 200, false, XLib.WINDOW_TARGET.New, "oMsgBox", false, false, false, false, false, false, false, false, false);
+                XLib.OpenWindowAdv(ref pgMe, "MsgBox.aspx", 420, 200, false, XLib.WINDOW_TARGET.New, "oMsgBox", false, false, false, false, false, false, false, false, false);
             }
         }
 
