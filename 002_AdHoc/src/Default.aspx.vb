@@ -74,7 +74,7 @@ Public Class _Default
         'This page allows you to test the currently filtered
         'versions of the datatable.
         Dim nPage As Integer = ahMain.CurrentPage
-        Dim bView As Boolean = IIf(nPage = 3, True, False)
+        Dim bView As Boolean = (nPage = 3)
         With Me
             .cmdOut1.Visible = bView
             .cmdOut2.Visible = bView
