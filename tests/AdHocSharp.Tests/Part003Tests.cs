@@ -67,11 +67,11 @@ namespace AdHocSharp.Tests
 			Browser chart = Chart();
 			Assert.Equal("/003_AdHocChartSharp/AdHocSharp/Chart.aspx?refresh=true", chart.Url.PathAndQuery);
 			Assert.Contains("parent.location='InsertChart.aspx'", chart.Html);
-			Assert.Equal(new[] { "UnitPrice", "ExtendedPrice" }, Regex.Matches(Regex.Match(chart.Html, "<select name=\"ddl1Feild\".*?</select>", RegexOptions.Singleline).Value,
+			Assert.Equal(new[] { "UnitPrice", "ExtendedPrice" }, Regex.Matches(Regex.Match(chart.Html, "<select name=\"ddl1Field\".*?</select>", RegexOptions.Singleline).Value,
 				"<option[^>]*>([^<]*)<").Cast<Match>().Select(m => m.Groups[1].Value));
 			Bitmap unitPrice = Picture(chart);
 			Assert.Equal(new Size(500, 300), unitPrice.Size);
-			Bitmap extendedPrice = Picture(chart.Post("ddl1Feild", "ExtendedPrice"));
+			Bitmap extendedPrice = Picture(chart.Post("ddl1Field", "ExtendedPrice"));
 			Assert.NotEqual(Bars(unitPrice), Bars(extendedPrice));
 			// Another user's chart leaves this one's picture in place.
 			Chart();

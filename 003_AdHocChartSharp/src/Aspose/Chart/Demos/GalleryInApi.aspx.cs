@@ -166,8 +166,7 @@ namespace Aspose.Chart.Demos
 
 		protected System.Web.UI.WebControls.Label Label67;
 		private System.Data.DataView dv;
-		private string Mode;
-		protected System.Web.UI.WebControls.DropDownList ddl1Feild;
+		protected System.Web.UI.WebControls.DropDownList ddl1Field;
 		private int seriesCount;
 
 		/// <summary>
@@ -177,7 +176,6 @@ namespace Aspose.Chart.Demos
 		private void Page_Load(object sender, System.EventArgs e)
 		{
 			pg=this.Page ;
-			Mode = Request["Mode"];
 			// With Refresh=true the page injects script that moves its parent frame to
 			// InsertChart.aspx, yet still builds a chart below.
 			if(Request["Refresh"]=="true")XLib.WriteJava(ref pg,"parent.location='InsertChart.aspx'","ASPOSEChart1"); 
@@ -205,7 +203,7 @@ namespace Aspose.Chart.Demos
 			// A new GUID per request keeps names unique, and the fixed "AsposeChartTemp.png"
 			// suffix is what the cleanup pattern below matches.
 			string generatedImageFile = subPath+"\\"
-				+Guid.NewGuid().ToString()+"AsposeChartTemp."+"png";
+				+Guid.NewGuid().ToString()+"AsposeChartTemp.png";
       
 			// Delete former Aspose temp files.
 			string[] tempAsposeImages = Directory.GetFiles(subPath,@"*AsposeChartTemp.png");
@@ -221,9 +219,8 @@ namespace Aspose.Chart.Demos
 					if(File.GetLastWriteTime(tempAsposeImages[i]) < DateTime.Now.AddMinutes(-Session.Timeout))
 						File.Delete(tempAsposeImages[i]);
 				}
-				catch(Exception ex)
+				catch(Exception)
 				{
-					string ss=ex.Message;
 				}
 			}
 
@@ -243,16 +240,14 @@ namespace Aspose.Chart.Demos
 
 		/// <summary>
 		/// Lists only Decimal, Double, Int32 and Int16 columns, so the value loop in BindData can parse the
-		/// chosen column as a number. rowNU counts columns and is not read.
+		/// chosen column as a number.
 		/// </summary>
 		private void LoadDDList()
 		{
-			int rowNU = 1;
 			foreach(DataColumn dc in dv.Table.Columns)
 			{
-				if(dc.DataType == System.Type.GetType("System.Decimal") || dc.DataType == System.Type.GetType("System.Double") || dc.DataType == System.Type.GetType("System.Int32") || dc.DataType == System.Type.GetType("System.Int16"))
-					ddl1Feild.Items.Add(dc.ToString());
-				rowNU ++;
+				if(dc.DataType == typeof(System.Decimal) || dc.DataType == typeof(System.Double) || dc.DataType == typeof(System.Int32) || dc.DataType == typeof(System.Int16))
+					ddl1Field.Items.Add(dc.ToString());
 			}
 		}
 		/// <summary>
@@ -336,8 +331,6 @@ namespace Aspose.Chart.Demos
 			// drawn.
 			TextBoxSeriesCount.Text = seriesCount.ToString();
 
-			Random r = new Random((int)DateTime.Now.Ticks);
-
 			// Parsing ignores case but throws if DropDownList1 holds text that is not a ChartType
 			// name.
 			ChartType type = (ChartType)System.Enum.Parse(typeof(ChartType),chartType, true);
@@ -406,11 +399,11 @@ namespace Aspose.Chart.Demos
 				chart.ChartArea.AngleY = int.Parse(Textbox20.Text);
 				chart.ChartArea.Cluster = CheckBox21.Checked;
 				chart.ChartArea.Perspective = int.Parse(Textbox21.Text);
-				chart.ChartArea.ThreeDFrameWidth = (float)int.Parse(Textbox22.Text);
+				chart.ChartArea.ThreeDFrameWidth = int.Parse(Textbox22.Text);
 				chart.ChartArea.LightStyle = (LightStyleType)System.Enum.Parse(typeof(LightStyleType), Dropdownlist11.SelectedItem.Text,true);
 			}
 
-			// Every series gets the same values, taken from the one column chosen in ddl1Feild.
+			// Every series gets the same values, taken from the one column chosen in ddl1Field.
 			// Only the name differs, "ASeries 0", "ASeries 1", and so on.
 			for(int s=0 ; s<seriesCount ; s++)
 			{
@@ -439,9 +432,9 @@ namespace Aspose.Chart.Demos
 				{
 					// A row without a value in the chosen column is left out. Each other cell goes
 					// through ToString and double.Parse, which follows the server culture.
-					if(dv.Table.Rows[i].IsNull(ddl1Feild.SelectedItem.Text))
+					if(dv.Table.Rows[i].IsNull(ddl1Field.SelectedItem.Text))
 						continue;
-					double number = double.Parse(dv.Table.Rows[i].ItemArray.GetValue (dv.Table.Columns.IndexOf (ddl1Feild.SelectedItem.Text)).ToString());
+					double number = double.Parse(dv.Table.Rows[i].ItemArray.GetValue (dv.Table.Columns.IndexOf (ddl1Field.SelectedItem.Text)).ToString());
 					chart.ChartArea.AxisX.IntervalType = IntervalType.Numeric;
 					ser.DataPoints.Add(number);
 
@@ -911,7 +904,7 @@ namespace Aspose.Chart.Demos
 			System.Drawing.ColorConverter cc = new System.Drawing.ColorConverter();
 			return (System.Drawing.Color)cc.ConvertFromString(colorText);
 		}
-		#region ΓΑ╜·Γ╠code
+		#region Web Form Designer generated code
 		override protected void OnInit(EventArgs e)
 		{
 			// CODEGEN: This call is required by the ASP.NET Web Form Designer.
