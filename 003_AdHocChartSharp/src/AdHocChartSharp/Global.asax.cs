@@ -10,7 +10,7 @@ namespace AdHocChartSharp
 	/// </summary>
 	public class Global : System.Web.HttpApplication
 	{
-		#region Vairable Declaration
+		#region Variable Declaration
 	    private System.ComponentModel.IContainer components = null;
 		#endregion
 
